@@ -43,6 +43,7 @@ Partial Class Casualty_CAIssueMarking
         Catch ex As Exception
             Dim objgen As New GenFunction
             objgen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript("ShowError('Error','Couldnot load');")
         End Try
     End Sub
 
@@ -89,6 +90,7 @@ Partial Class Casualty_CAIssueMarking
         Catch ex As Exception
             Dim objgen As New GenFunction
             objgen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript("ShowError('Error','Couldnot load');")
         End Try
     End Sub
 
@@ -133,6 +135,7 @@ Partial Class Casualty_CAIssueMarking
         Catch ex As Exception
             Dim objgen As New GenFunction
             objgen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript("ShowError('Error','Couldnot save');")
         End Try
     End Sub
 

@@ -98,9 +98,23 @@ Public Class IssueMarkingTests
     End Sub
 
     <Fact>
+    Public Sub SaveAndOpenThatFailInTheDatabaseSaySo()
+        Dim sislno As Integer = AddIssue("A")
+        Dim html As String = SignIn()
+        Sql("REVOKE SELECT ON issue_mast FROM cas")
+        Try
+            Assert.Contains("ShowError('Error','Couldnot save')", PostBack(html, "btSave", sislno))
+            Assert.Contains("ShowError('Error','Couldnot load')", Client.GetAsync("CAIssueMarking.aspx").Result.Content.ReadAsStringAsync().Result)
+        Finally
+            Sql("GRANT SELECT ON issue_mast TO cas")
+        End Try
+        Assert.False(Sql("SELECT marked FROM issue_mast WHERE sislno = @p0", sislno))
+    End Sub
+
+    <Fact>
     Public Sub FailedLoadIsWrittenToTheLogFile()
         Dim sislno As Integer = AddIssue("A", "Gauze")
-        PostBack(SignIn().Replace("value=""" & sislno & """", "value=""x" & sislno & """"), "btnLoadDetls", "x" & sislno)
+        Assert.Contains("ShowError('Error','Couldnot load')", PostBack(SignIn().Replace("value=""" & sislno & """", "value=""x" & sislno & """"), "btnLoadDetls", "x" & sislno))
         Dim log As String = IO.File.ReadAllText(AppContext.BaseDirectory & "../../../../src/App_Data/ErrorLog.txt")
         Assert.Contains("Method : LoadIssueMarkingDetls", log)
         Assert.Contains("""x" & sislno & """", log)
