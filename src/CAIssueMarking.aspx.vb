@@ -64,7 +64,6 @@ Partial Class Casualty_CAIssueMarking
             Dim chk As HtmlInputCheckBox
             With rptIssuedMast
                 For intCntr As Integer = 0 To rptIssuedMast.Items.Count - 1
-                    chk = New HtmlInputCheckBox
                     chk = CType(.Items(intCntr).FindControl("rptCheckmark"), HtmlInputCheckBox)
                     If chk.Checked = True Then
                         Sislno = CType(.Items(intCntr).FindControl("hidSislno"), HtmlInputHidden).Value.ToString
@@ -105,7 +104,6 @@ Partial Class Casualty_CAIssueMarking
             Dim chk As HtmlInputCheckBox
             With rptIssuedMast
                 For intCntr As Integer = 0 To rptIssuedMast.Items.Count - 1
-                    chk = New HtmlInputCheckBox
                     chk = CType(.Items(intCntr).FindControl("rptCheckmark"), HtmlInputCheckBox)
                     If chk.Checked = True Then
                         ' Values are trimmed before saving; LoadIssueMarkingDetls passes them
