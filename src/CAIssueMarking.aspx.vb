@@ -66,7 +66,7 @@ Partial Class Casualty_CAIssueMarking
                 For intCntr As Integer = 0 To rptIssuedMast.Items.Count - 1
                     chk = CType(.Items(intCntr).FindControl("rptCheckmark"), HtmlInputCheckBox)
                     If chk.Checked = True Then
-                        Sislno = CType(.Items(intCntr).FindControl("hidSislno"), HtmlInputHidden).Value.ToString
+                        Sislno = CType(.Items(intCntr).FindControl("hidSislno"), HtmlInputHidden).Value
                         dtdetls = objinfo.GetIssuedMarkDetls(Sislno)
                         ' dt starts with no columns, so ImportRow has nothing to copy into. Until
                         ' a fetched table brings rows, the fetched table replaces dt whole; later
